@@ -257,6 +257,7 @@ Public Class DLphidgetKitWrapper
         ReDim Preserve prodID(prodCount - 1)
         ReDim Preserve prodDesc(prodCount - 1)
         ReDim Preserve prodMath(prodCount - 1)
+        ReDim Preserve prodUnits(prodCount - 1)
 
     End Sub
     'This method is called to see if the Phidget software has been installed.
