@@ -317,6 +317,7 @@ Public Class DLphidgetKitWrapper
         For jj As Integer = 0 To (DLphidgetWrapper_DigitalOutputArray.Length - 1)
             DLphidgetWrapper_DigitalOutputArray(jj) = False
         Next
+        DLphidgetWrapper_PhidgetsConnected = False
         RaiseEvent Phidgets_KitDisconnected()          'trigger the event to parent program
     End Sub
 

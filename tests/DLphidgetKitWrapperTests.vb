@@ -156,6 +156,7 @@ Public Class DLphidgetKitWrapperTests
             Assert.DoesNotContain(True, wrapper.DLphidgetWrapper_DigitalInputArray)
             Assert.DoesNotContain(True, wrapper.DLphidgetWrapper_DigitalOutputArray)
             Assert.False(wrapper.Phidgets_IsKitOpen())
+            Assert.False(wrapper.DLphidgetWrapper_PhidgetsConnected)
             Assert.False(wrapper.Phidgets_Connect())        'no board on the bus: no pins to count
             Assert.False(wrapper.DLphidgetWrapper_PhidgetsConnected)
         Finally
