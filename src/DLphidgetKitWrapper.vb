@@ -302,7 +302,7 @@ Public Class DLphidgetKitWrapper
     End Sub
 
     Private Sub Phidgets_Handler_KitAttached(sender As Object, e As Phidgets.Events.AttachEventArgs)
-        Dim success As Boolean = Phidgets_Connect()
+        Phidgets_Connect()
         RaiseEvent Phidgets_KitConnected()          'trigger the event to parent program
     End Sub
 
